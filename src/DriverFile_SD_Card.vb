@@ -125,7 +125,8 @@ Module DriverFile_SD_Card
                 Application.DoEvents()
                 FileSave = Array_DriveRemovibili(i - 1) + PATH_SAVE_RICETTA
 
-                If File.Exists(FileSave) Then
+                ' Only the card chosen above, which every save then writes to, is read.
+                If Array_DriveRemovibili(i - 1) = Drive_Card_Select AndAlso File.Exists(FileSave) Then
 
 
                     ' Fields exclude the '<' separators and line breaks, and in UTF-8 a character
@@ -187,7 +188,6 @@ Module DriverFile_SD_Card
                         End While
                     End Using
 
-                    ' Only the first drive holding the file is read.
                     Exit For
 
                 End If

@@ -217,7 +217,6 @@ Public Class Form1
         ' unlocked before this step's values are loaded.
         ComboBox_Special.SelectedIndex = -1
         ComboBox_Special.SelectedIndex = 0
-        ComboBox_Velocita.SelectedIndex = Array_StepRicetta(Indice - 1).Velocita
 
         ' A stored temperature of 255 means the step has no temperature.
         If Array_StepRicetta(Indice - 1).Temperatura = 255 Then
@@ -241,6 +240,9 @@ Public Class Form1
                 End If
             End If
         End If
+
+        ' After the temperature box, because speed 0 (PULSE SPEED) is refused while it is unchecked.
+        ComboBox_Velocita.SelectedIndex = Array_StepRicetta(Indice - 1).Velocita
 
         ' A stored time equal to this string means the step has no time. The checkbox is cleared
         ' and the picker reset to midnight today, the zero value the ENTER handler compares
@@ -339,15 +341,15 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Loads the selected recipe from USER\USER.XML and opens the name screen with the name filled
-    ''' in and the description blank. With nothing selected it does nothing.
+    ''' Loads the selected recipe from USER\USER.XML and opens the name screen with the name and the
+    ''' description filled in. With nothing selected it does nothing.
     ''' </summary>
     Private Sub Inizio_Modifica_Ricetta()
         If (ListBox1.SelectedIndex >= 0) Then
             NomeRicettaDaModificare = ListBox1.SelectedItem.ToString
             DriverFile_SD_Card.SD_card_LeggiRicetta_da_File("USER\USER.XML", NomeRicettaDaModificare)
             TextBox1.Text = NomeRicettaDaModificare
-            TextBox2.Text = ""
+            TextBox2.Text = DescrizioneNuovaRicetta
 
             FinestraSelezionata(GroupBox_Mem1)
         End If
@@ -656,8 +658,9 @@ Public Class Form1
                             ' The new ingredient goes in front of the first ingredient attached to
                             ' a later step, so ingredients stay grouped in step order. Example:
                             ' ingredients on steps 1, 1, 3 and chosen step 2; it lands in slot 3,
-                            ' ahead of the step-3 one.
-                            If Array_StepIngredienti(i - 1).StepRiferimento > IndiceModifica_StepRicetta Then
+                            ' ahead of the step-3 one. With no later step it takes the first free
+                            ' slot (StepRiferimento 0).
+                            If Array_StepIngredienti(i - 1).StepRiferimento > IndiceModifica_StepRicetta Or Array_StepIngredienti(i - 1).StepRiferimento = 0 Then
                                 If Not bOk Then
                                     bOk = True
 
