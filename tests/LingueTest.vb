@@ -6,13 +6,13 @@ Public Class LingueTest
         Try
             LinguaSelezionata = 0
             Dialogo.Show()
-            Dialogo.ListLingue.SelectedIndex = 2
+            Dialogo.Lista.SelectedIndex = 2
             Premi(Dialogo.btn_Annulla)
             Assert.Equal(0, LinguaSelezionata)
 
             Dialogo = New frmOpzioni
             Dialogo.Show()
-            Dialogo.ListLingue.SelectedIndex = 6
+            Dialogo.Lista.SelectedIndex = 6
             Premi(Dialogo.btn_OK)
             LinguaSelezionata = 0
             Caricamento_ConfigurazioneSoftware()

@@ -170,8 +170,8 @@ Public Class RicetteTest
 
         Dialogo = New FrmSel_SDCard
         Dialogo.Show()
-        Assert.Equal(2, Dialogo.ListCard.Items.Count)
-        Dialogo.ListCard.SelectedIndex = 1
+        Assert.Equal(2, Dialogo.Lista.Items.Count)
+        Dialogo.Lista.SelectedIndex = 1
         Premi(Dialogo.btn_OK)
         Assert.True(Conferma_SDCard)
         Assert.Equal(Seconda & Path.DirectorySeparatorChar, Drive_Card_Select)
