@@ -606,6 +606,7 @@ Module DriverFile_SD_Card
 
         Catch ex As Exception
 
+            If TextIn IsNot Nothing Then TextIn.Close()
             AggiornaFileLOG()
             SendErrorMessage()
 
@@ -683,14 +684,15 @@ Module DriverFile_SD_Card
                                 For i = 1 To CampoFile.Length
 
                                     If Mid(CampoFile(i - 1), 1, 2) = "Y>" Then
-                                        NomeNuovaRicetta = Recupera_testo_da_file(CampoFile(i - 1))
+                                        CampoFile_Valore_1 = Recupera_testo_da_file(CampoFile(i - 1))
                                     End If
 
-                                    ' NomeNuovaRicetta takes each recipe's name as the line is
+                                    ' CampoFile_Valore_1 takes each recipe's name as the line is
                                     ' read, so the fields below are loaded only for the requested
-                                    ' recipe. Y must come before K, W, Z and O on the line. After
-                                    ' the loop it holds the name of the last recipe in the file.
-                                    If NomeNuovaRicetta = NomeRicetta Then
+                                    ' recipe, whose name alone goes to NomeNuovaRicetta. Y must come
+                                    ' before K, W, Z and O on the line.
+                                    If CampoFile_Valore_1 = NomeRicetta Then
+                                        NomeNuovaRicetta = CampoFile_Valore_1
 
                                         If Mid(CampoFile(i - 1), 1, 2) = "K>" Then
                                             DescrizioneNuovaRicetta = Recupera_testo_da_file(CampoFile(i - 1))
@@ -716,7 +718,7 @@ Module DriverFile_SD_Card
                                 IndiceStep = 0
                                 IndiceIngrediente = 0
 
-                                If NomeNuovaRicetta <> NomeRicetta Then
+                                If CampoFile_Valore_1 <> NomeRicetta Then
                                     flag_base64 = True
                                 Else
                                     flag_base64 = False
@@ -864,6 +866,7 @@ Module DriverFile_SD_Card
 
 
         Catch ex As Exception
+            If TextIn IsNot Nothing Then TextIn.Close()
             AggiornaFileLOG()
             SendErrorMessage()
         End Try
@@ -914,7 +917,7 @@ Module DriverFile_SD_Card
 
                 ' non ho niente da cancellare
                 ControlloFileOK = True
-                Exit Function
+                Return ControlloFileOK
 
             End If
 
@@ -1066,6 +1069,7 @@ Module DriverFile_SD_Card
         Catch ex As Exception
 
             FileClose(ProgressivoSalva)
+            If TextIn IsNot Nothing Then TextIn.Close()
 
             AggiornaFileLOG()
             SendErrorMessage()
@@ -1276,6 +1280,7 @@ Module DriverFile_SD_Card
         Catch ex As Exception
 
             FileClose(ProgressivoSalva)
+            If TextIn IsNot Nothing Then TextIn.Close()
             AggiornaFileLOG()
             SendErrorMessage()
 

@@ -257,10 +257,11 @@ Public Class Form1
             CheckState_Time.CheckState = CheckState.Checked
         End If
 
-        ' If assigning the stored tool throws, the first real tool is shown (index 1, after the
-        ' blank item).
+        ' A stored tool that is not in the list, such as one saved in another language, shows the
+        ' first real tool (index 1, after the blank item).
         Try
-            Step_Utensile.SelectedItem = Array_StepRicetta(Indice - 1).Utensile
+            Step_Utensile.SelectedIndex = Step_Utensile.Items.IndexOf(Array_StepRicetta(Indice - 1).Utensile)
+            If Step_Utensile.SelectedIndex < 0 Then Step_Utensile.SelectedIndex = 1
         Catch ex As Exception
             Step_Utensile.SelectedIndex = 1
         End Try
@@ -359,6 +360,8 @@ Public Class Form1
         If ListSelMod.SelectedIndex >= 0 Then
             Select Case ListSelMod.SelectedIndex
                 Case 0
+                    ' Like btn_NewStep, refused once all 20 slots are used.
+                    If IndiceGenerale_StepRicetta >= 20 Then Exit Sub
                     OperazioneModificaRicetta = EnumModificaRicetta.NUOVO_STEP
                     FinestraSelezionata(GroupBox_Mem2)
                     ' The counter rises before the screen opens so the header reads N/N for the
@@ -387,6 +390,7 @@ Public Class Form1
 
                     End If
                 Case 3
+                    If IndiceGenerale_StepIngrediente >= 20 Then Exit Sub
                     OperazioneModificaRicetta = EnumModificaRicetta.NUOVO_INGREDIENTE
                     FinestraSelezionata(GroupBox_Mem3)
                     ' A new ingredient starts attached to step 1; + and - change that step before
@@ -601,12 +605,16 @@ Public Class Form1
                                     Next
 
                                     ' Ingredients attached to the deleted step are removed as
-                                    ' well, each by shifting every later entry down one slot.
+                                    ' well, each by shifting every later entry down one slot and
+                                    ' clearing the last one; those of later steps follow their
+                                    ' step down by one.
                                     For i = 1 To 20
                                         If Array_StepIngredienti(i - 1).StepRiferimento = IndiceModifica_StepRicetta Then
                                             For ii = i To (20 - 1)
                                                 Array_StepIngredienti(ii - 1) = Array_StepIngredienti(ii)
                                             Next
+                                            Array_StepIngredienti(19) = Nothing
+                                            IndiceGenerale_StepIngrediente -= 1
                                             ' Stepping i back rechecks the same slot, because the
                                             ' shift has just moved the next ingredient into it.
                                             ' Example: ingredients in slots 3 and 4 both belong to
@@ -614,6 +622,8 @@ Public Class Form1
                                             ' into slot 3, which is then checked again and removed
                                             ' too.
                                             i -= 1
+                                        ElseIf Array_StepIngredienti(i - 1).StepRiferimento > IndiceModifica_StepRicetta Then
+                                            Array_StepIngredienti(i - 1).StepRiferimento -= 1
                                         End If
                                     Next
                                     ' Reached only if both shift loops finished; an exception
@@ -693,11 +703,12 @@ Public Class Form1
 
                             If vbYes = MsgBox(Array_TabellaLingue(LinguaSelezionata, 54), MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2 + MsgBoxStyle.Question) Then
                                 Try
-                                    ' Later ingredients move down one slot; the counter drops only
-                                    ' if the shift finished.
+                                    ' Later ingredients move down one slot and the last one is
+                                    ' cleared; the counter drops only if the shift finished.
                                     For i = IndiceModifica_StepIngrediente To 19
                                         Array_StepIngredienti(i - 1) = Array_StepIngredienti(i)
                                     Next
+                                    Array_StepIngredienti(19) = Nothing
                                     IndiceGenerale_StepIngrediente -= 1
                                 Catch ex2
                                 End Try
@@ -808,7 +819,10 @@ Public Class Form1
             Case EnumEsecuzioneProgramma.MODIFICA
 
                 If OperazioneModificaRicetta = EnumModificaRicetta.NUOVO_STEP Then
-                    IndiceGenerale_StepRicetta -= 1
+                    ' Only what is still on its screen is dropped; a step confirmed with ENTER
+                    ' stays, and so does the step when an ingredient after it is cancelled.
+                    If GroupBox_Mem2.Visible Then IndiceGenerale_StepRicetta -= 1
+                    If GroupBox_Mem3.Visible Then IndiceGenerale_StepIngrediente -= 1
                     OperazioneModificaRicetta = EnumModificaRicetta.ATTESA
                     FinestraSelezionata(GroupBox_Modify2)
                 Else

@@ -51,19 +51,27 @@ Module Aiuti
     End Function
 
     ''' <summary>
-    ''' Saves a one-step recipe through the program's own writer, as the end of a new recipe does.
+    ''' Saves a recipe through the program's own writer, as the end of a new recipe does: one step
+    ''' unless told, alike, and ingredient n (if any) on step n.
     ''' </summary>
-    Sub SalvaRicetta(ByVal Nome As String, Optional ByVal Velocita As Integer = 3, Optional ByVal Temperatura As Integer = 255)
+    Sub SalvaRicetta(ByVal Nome As String, Optional ByVal Velocita As Integer = 3, Optional ByVal Temperatura As Integer = 255, Optional ByVal Utensile As String = "LAMA", Optional ByVal Passi As Integer = 1, Optional ByVal Ingredienti As Integer = 0)
         Assert.True(SD_Card_CaricaNomiRicette())
         ResetTabelleRicetta()
         NomeNuovaRicetta = Nome
         DescrizioneNuovaRicetta = "DI " & Nome
-        IndiceGenerale_StepRicetta = 1
-        Array_StepRicetta(0).StepATTIVO = True
-        Array_StepRicetta(0).Utensile = "LAMA"
-        Array_StepRicetta(0).Velocita = Velocita
-        Array_StepRicetta(0).Temperatura = Temperatura
-        Array_StepRicetta(0).Tempo = Today.AddSeconds(90)
+        IndiceGenerale_StepRicetta = Passi
+        IndiceGenerale_StepIngrediente = Ingredienti
+        For i = 0 To Passi - 1
+            Array_StepRicetta(i).StepATTIVO = True
+            Array_StepRicetta(i).Utensile = Utensile
+            Array_StepRicetta(i).Velocita = Velocita
+            Array_StepRicetta(i).Temperatura = Temperatura
+            Array_StepRicetta(i).Tempo = Today.AddSeconds(90)
+        Next
+        For i = 0 To Ingredienti - 1
+            Array_StepIngredienti(i).Ingrediente = "INGREDIENTE " & (i + 1)
+            Array_StepIngredienti(i).StepRiferimento = i + 1
+        Next
         Assert.True(SD_card_SalvaNuovaRicetta(FILE_RICETTE))
     End Sub
 

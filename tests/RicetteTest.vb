@@ -128,10 +128,60 @@ Public Class RicetteTest
         Assert.Equal({"PRIMA", "SECONDA", "TERZA"}, NomiSullaCard())
         Assert.Equal(3, IndiceGenerale_Ricette)
         SD_card_LeggiRicetta_da_File(FILE_RICETTE, "SECONDA")
-        Assert.Equal("CAMBIATA", DescrizioneNuovaRicetta)
+        Assert.Equal(("SECONDA", "CAMBIATA"), (NomeNuovaRicetta, DescrizioneNuovaRicetta))
         Assert.Equal((0, 90), (Array_StepRicetta(0).Velocita, Array_StepRicetta(0).Temperatura))
         Assert.Equal(1, IndiceGenerale_StepIngrediente)
         Assert.Equal(("SALE", 5, 1), (Array_StepIngredienti(0).Ingrediente, Array_StepIngredienti(0).Quantita, Array_StepIngredienti(0).StepRiferimento))
+    End Sub
+
+    <Fact>
+    Sub ModificaRicetta_UtensileIgnotoMostraIlPrimoEUnNuovoStepConfermatoRestaDopoEsc()
+        NuovaCard()
+        Dim F As Form1 = Avvia()
+        SalvaRicetta("IGNOTO", Utensile:="MACINA")
+
+        Premi(F.btn_Modifica)
+        F.ListBox1.SelectedIndex = 0
+        Premi(F.PictureBox8)
+        Premi(F.PictureBox8)
+
+        ' The stored tool is not in the list: the first tool replaces the one left on screen.
+        F.Step_Utensile.SelectedIndex = 2
+        F.ListSelMod.SelectedIndex = 1
+        Premi(F.PictureBox8)
+        Assert.Equal(1, F.Step_Utensile.SelectedIndex)
+        Premi(F.PictureBox1)
+
+        ' A new step confirmed with ENTER, then ESC on the panel that follows.
+        F.ListSelMod.SelectedIndex = 0
+        Premi(F.PictureBox8)
+        F.Step_Utensile.SelectedIndex = 3
+        F.CheckState_Time.Checked = True
+        F.Step_Tempo.Value = Today.AddSeconds(60)
+        Premi(F.PictureBox8)
+        Premi(F.PictureBox1)
+        Assert.True(F.GroupBox_Modify2.Visible)
+        Assert.Equal(2, IndiceGenerale_StepRicetta)
+        Assert.Equal("MESCOLATORE", Array_StepRicetta(1).Utensile)
+    End Sub
+
+    <Fact>
+    Sub ModificaRicetta_ConVentiStepEVentiIngredientiNonNeApreAltri()
+        NuovaCard()
+        Dim F As Form1 = Avvia()
+        SalvaRicetta("PIENA", Passi:=20, Ingredienti:=20)
+
+        Premi(F.btn_Modifica)
+        F.ListBox1.SelectedIndex = 0
+        Premi(F.PictureBox8)
+        Premi(F.PictureBox8)
+        For Each Azione In {0, 3}
+            F.ListSelMod.SelectedIndex = Azione
+            Premi(F.PictureBox8)
+            Assert.True(F.GroupBox_Modify2.Visible)
+        Next
+        Assert.Equal((20, 20), (IndiceGenerale_StepRicetta, IndiceGenerale_StepIngrediente))
+        Assert.Equal("INGREDIENTE 20", Array_StepIngredienti(19).Ingrediente)
     End Sub
 
     <Fact>
