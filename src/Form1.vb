@@ -257,11 +257,11 @@ Public Class Form1
             CheckState_Time.CheckState = CheckState.Checked
         End If
 
-        ' A stored tool that is not in the list, such as one saved in another language, shows the
-        ' first real tool (index 1, after the blank item).
+        ' A stored tool that is not in the list, such as one saved in another language, has no
+        ' index there, so reading it throws and the first real tool is shown (index 1, after the
+        ' blank item).
         Try
-            Step_Utensile.SelectedIndex = Step_Utensile.Items.IndexOf(Array_StepRicetta(Indice - 1).Utensile)
-            If Step_Utensile.SelectedIndex < 0 Then Step_Utensile.SelectedIndex = 1
+            Step_Utensile.SelectedItem = Step_Utensile.Items(Step_Utensile.Items.IndexOf(Array_StepRicetta(Indice - 1).Utensile))
         Catch ex As Exception
             Step_Utensile.SelectedIndex = 1
         End Try
