@@ -102,12 +102,8 @@ Module DriverFile_SD_Card
         Dim CampoFile() As String
         Dim i As Integer
 
-        Dim ProgressivoSalva As Integer
-
         Dim CampoFile_Valore As String
 
-        Dim Nomericetta As String
-        Dim Tag() As String
         Dim ii As Integer
 
         IndiceGenerale_Ricette = 0
@@ -405,7 +401,6 @@ Module DriverFile_SD_Card
 
     Public Function SD_card_SalvaNuovaRicetta(ByVal FileSave As String) As Boolean
 
-        Dim ControlloOK As Boolean = False
         Dim ControlloFileOK As Boolean = False
         Dim DriveSelect As String
         Dim RecentiRicetteFolder As String
@@ -415,18 +410,12 @@ Module DriverFile_SD_Card
         Dim CampoFile() As String
         Dim i As Integer
 
-        Dim ProgressivoSalva As Integer
-
-        Dim CampoFile_Valore As String
-        Dim OldTesta As String
-
-        RecentiRicetteFolder = Path.GetDirectoryName(FileSave)
         ScriviTestata = False
         FileEsisteCard = True
         Dim PrimaRicettaVuota As Boolean = True
 
 
-        Dim FileTemp, Riga_read As String
+        Dim Riga_read As String
         Dim TextIn As StreamReader
         Dim MySaveArray As New ArrayList
 
@@ -622,30 +611,19 @@ Module DriverFile_SD_Card
 
 
     Public Sub SD_card_LeggiRicetta_da_File(ByVal FileSave As String, ByVal NomeRicetta As String)
-        Dim ControlloFileOK As Boolean = False
-        Dim ControlloOK As Boolean = False
         Dim DriveSelect As String
-        Dim RecentiRicetteFolder As String
 
 
         Dim TextIn As StreamReader
         Dim CampoFile() As String
         Dim i As Integer
-        Dim IndiceRicetta As Integer
-        Dim RicettaOK As Boolean = False
         Dim IndiceStep As Integer
-        Dim StepOK As Boolean = False
-        Dim ProgressivoSalva As Integer
         Dim IndiceIngrediente As Integer
-        Dim IngredienteOK As Boolean = False
         Dim flag_base64 As Boolean
         Dim Riga_read, CampoFile_Valore As String
         Dim CampoFile_Valore_1 As String
         Dim ValoreHEX As Integer
-        Dim ValoreTemperature As Integer
         Dim ValoreUnita As String
-
-        RecentiRicetteFolder = Path.GetDirectoryName(FileSave)
 
         Try
 
@@ -882,31 +860,22 @@ Module DriverFile_SD_Card
     Public Array_NomiRicetteDaCancellare As New ArrayList
 
     Public Function SD_card_CancellaRicette_Esistenti(ByVal FileSave As String) As Boolean
-        Dim ControlloOK As Boolean = False
 
         Dim ControlloFileOK As Boolean = False
         Dim DriveSelect As String
-        Dim RecentiRicetteFolder As String
-        Dim FileEsisteCard As Boolean
         Dim ScriviTestata As Boolean
 
         Dim CampoFile() As String
         Dim i, ii As Integer
 
-        Dim ProgressivoSalva As Integer
-
         Dim CampoFile_Valore As String
-        Dim OldTesta As String
 
-        RecentiRicetteFolder = Path.GetDirectoryName(FileSave)
         ScriviTestata = False
-        FileEsisteCard = True
 
         Dim NomeRicetta As String
-        Dim Nuova_ListaRicette As Boolean = True
 
 
-        Dim FileTemp, Riga_read As String
+        Dim Riga_read As String
         Dim TextIn As StreamReader
         Dim MySaveArray As New ArrayList
 
@@ -1068,7 +1037,6 @@ Module DriverFile_SD_Card
 
         Catch ex As Exception
 
-            FileClose(ProgressivoSalva)
             If TextIn IsNot Nothing Then TextIn.Close()
 
             AggiornaFileLOG()
@@ -1091,28 +1059,20 @@ Module DriverFile_SD_Card
 
     Public Function SD_card_SalvaRicettaEsistente(ByVal FileSave As String) As Boolean
 
-        Dim ControlloOK As Boolean = False
         Dim ControlloFileOK As Boolean = False
         Dim DriveSelect As String
-        Dim RecentiRicetteFolder As String
-        Dim FileEsisteCard As Boolean
         Dim ScriviTestata As Boolean
 
         Dim CampoFile() As String
         Dim i As Integer
 
-        Dim ProgressivoSalva As Integer
-
         Dim CampoFile_Valore As String
-        Dim OldTesta As String
 
-        RecentiRicetteFolder = Path.GetDirectoryName(FileSave)
-        FileEsisteCard = False
         ScriviTestata = False
         Dim RicettaDaModificareOK As Boolean = False
 
 
-        Dim NomeRicetta, FileTemp, Riga_read As String
+        Dim NomeRicetta, Riga_read As String
         Dim TextIn As StreamReader
         Dim MySaveArray As New ArrayList
 
@@ -1279,7 +1239,6 @@ Module DriverFile_SD_Card
 
         Catch ex As Exception
 
-            FileClose(ProgressivoSalva)
             If TextIn IsNot Nothing Then TextIn.Close()
             AggiornaFileLOG()
             SendErrorMessage()
