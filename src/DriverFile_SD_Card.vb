@@ -112,7 +112,7 @@ Module DriverFile_SD_Card
 
         If SD_card_TabellaDrive_Removibili(True) = True Then
 
-            Dim condition_bool As Boolean = False
+            Dim ControlloFallito As Boolean = False
 
             AvvioFormAttesa()
 
@@ -178,7 +178,7 @@ Module DriverFile_SD_Card
 
                                 Next
                             Catch
-                                condition_bool = True
+                                ControlloFallito = True
                             End Try
 
                         End While
@@ -192,7 +192,7 @@ Module DriverFile_SD_Card
 
             ChiudiFormAttesa()
 
-            If condition_bool = True Then
+            If ControlloFallito = True Then
                 Generic_Error_Message((Array_TabellaLingue(LinguaSelezionata, 85)))
             End If
 
@@ -200,11 +200,11 @@ Module DriverFile_SD_Card
             ' U is written with three digits, so 999 is the last value it can hold, and the call
             ' fails at that value.
             If IndiceGenerale_Ricette >= 999 Then
-                condition_bool = True
+                ControlloFallito = True
                 Generic_Error_Message((Array_TabellaLingue(LinguaSelezionata, 86)))
             End If
 
-            If condition_bool = False Then
+            If ControlloFallito = False Then
                 ControlloFileOK = True
             End If
 
@@ -404,14 +404,14 @@ Module DriverFile_SD_Card
         Dim ControlloFileOK As Boolean = False
         Dim DriveSelect As String
         Dim RecentiRicetteFolder As String
-        Dim FileEsisteCard As Boolean
-        Dim ScriviTestata As Boolean
+        Dim NuovaRicettaDaScrivere As Boolean
+        Dim SaltaRicetta As Boolean
 
         Dim CampoFile() As String
         Dim i As Integer
 
-        ScriviTestata = False
-        FileEsisteCard = True
+        SaltaRicetta = False
+        NuovaRicettaDaScrivere = True
         Dim PrimaRicettaVuota As Boolean = True
 
 
@@ -499,21 +499,21 @@ Module DriverFile_SD_Card
                                 Next ' campi ric
 
 
-                                ScriviTestata = False
+                                SaltaRicetta = False
 
 
                                 If ID_Ricetta = 0 And PrimaRicettaVuota = True Then
                                     PrimaRicettaVuota = False
-                                    ScriviTestata = True
+                                    SaltaRicetta = True
                                 End If
 
-                                If ScriviTestata = False Then
+                                If SaltaRicetta = False Then
                                     MySaveArray.Add(Riga_read)
                                 Else
 
-                                    If FileEsisteCard = True Then
+                                    If NuovaRicettaDaScrivere = True Then
 
-                                        FileEsisteCard = False
+                                        NuovaRicettaDaScrivere = False
                                         MySaveArray.Add(SD_card_Converti_CampoRicetta(CAMPO_HEADER_RICETTA, 1))
                                         For i = 1 To 20
                                             MySaveArray.Add(SD_card_Converti_CampoRicetta(CAMPO_HEADER_STEP, i - 1))
@@ -528,7 +528,7 @@ Module DriverFile_SD_Card
 
                             Case Else
 
-                                If ScriviTestata = False Then
+                                If SaltaRicetta = False Then
                                     MySaveArray.Add(Riga_read)
                                 End If
 
@@ -544,7 +544,7 @@ Module DriverFile_SD_Card
 
                 End If
 
-                If FileEsisteCard = True Then
+                If NuovaRicettaDaScrivere = True Then
                     MySaveArray.Add(SD_card_Converti_CampoRicetta(CAMPO_HEADER_RICETTA, 1))
                     For i = 1 To 20
                         MySaveArray.Add(SD_card_Converti_CampoRicetta(CAMPO_HEADER_STEP, i - 1))
@@ -619,9 +619,9 @@ Module DriverFile_SD_Card
         Dim i As Integer
         Dim IndiceStep As Integer
         Dim IndiceIngrediente As Integer
-        Dim flag_base64 As Boolean
+        Dim AltraRicetta As Boolean
         Dim Riga_read, CampoFile_Valore As String
-        Dim CampoFile_Valore_1 As String
+        Dim NomeRicettaLetta As String
         Dim ValoreHEX As Integer
         Dim ValoreUnita As String
 
@@ -662,15 +662,15 @@ Module DriverFile_SD_Card
                                 For i = 1 To CampoFile.Length
 
                                     If Mid(CampoFile(i - 1), 1, 2) = "Y>" Then
-                                        CampoFile_Valore_1 = Recupera_testo_da_file(CampoFile(i - 1))
+                                        NomeRicettaLetta = Recupera_testo_da_file(CampoFile(i - 1))
                                     End If
 
-                                    ' CampoFile_Valore_1 takes each recipe's name as the line is
+                                    ' NomeRicettaLetta takes each recipe's name as the line is
                                     ' read, so the fields below are loaded only for the requested
                                     ' recipe, whose name alone goes to NomeNuovaRicetta. Y must come
                                     ' before K, W, Z and O on the line.
-                                    If CampoFile_Valore_1 = NomeRicetta Then
-                                        NomeNuovaRicetta = CampoFile_Valore_1
+                                    If NomeRicettaLetta = NomeRicetta Then
+                                        NomeNuovaRicetta = NomeRicettaLetta
 
                                         If Mid(CampoFile(i - 1), 1, 2) = "K>" Then
                                             DescrizioneNuovaRicetta = Recupera_testo_da_file(CampoFile(i - 1))
@@ -696,16 +696,16 @@ Module DriverFile_SD_Card
                                 IndiceStep = 0
                                 IndiceIngrediente = 0
 
-                                If CampoFile_Valore_1 <> NomeRicetta Then
-                                    flag_base64 = True
+                                If NomeRicettaLetta <> NomeRicetta Then
+                                    AltraRicetta = True
                                 Else
-                                    flag_base64 = False
+                                    AltraRicetta = False
                                 End If
 
                             Case CAMPO_HEADER_STEP
 
                                 ' Ciclo tutti i campi del file
-                                If flag_base64 = False Then
+                                If AltraRicetta = False Then
 
 
                                     ' Index 1 is "S>1" or "S>0", because index 0 is the empty text
@@ -776,7 +776,7 @@ Module DriverFile_SD_Card
 
                             Case CAMPO_HEADER_INGREDIENTE
 
-                                If flag_base64 = False Then
+                                If AltraRicetta = False Then
                                     IndiceIngrediente = IndiceIngrediente + 1
                                     For i = 1 To CampoFile.Length
 
@@ -863,14 +863,14 @@ Module DriverFile_SD_Card
 
         Dim ControlloFileOK As Boolean = False
         Dim DriveSelect As String
-        Dim ScriviTestata As Boolean
+        Dim SaltaRicetta As Boolean
 
         Dim CampoFile() As String
         Dim i, ii As Integer
 
         Dim CampoFile_Valore As String
 
-        ScriviTestata = False
+        SaltaRicetta = False
 
         Dim NomeRicetta As String
 
@@ -942,7 +942,7 @@ Module DriverFile_SD_Card
                                 Dim ID_Ricetta As Byte = 1
 
                                 ' Ciclo tutti i campi del file
-                                ScriviTestata = False
+                                SaltaRicetta = False
                                 NomeRicetta = ""
 
                                 For i = 1 To CampoFile.Length
@@ -962,31 +962,31 @@ Module DriverFile_SD_Card
 
 
                                 ' R0 placeholders and recipes without a name are dropped along
-                                ' with the matched names. ScriviTestata stays set until the next R
+                                ' with the matched names. SaltaRicetta stays set until the next R
                                 ' line, so their step and ingredient lines are skipped as well.
                                 If ID_Ricetta = 0 Then
-                                    ScriviTestata = True
+                                    SaltaRicetta = True
                                 End If
 
                                 If NomeRicetta = "" Then
-                                    ScriviTestata = True
+                                    SaltaRicetta = True
                                 End If
 
                                 For ii = 1 To Array_NomiRicetteDaCancellare.Count
                                     If NomeRicetta = Array_NomiRicetteDaCancellare.Item(ii - 1) Then
-                                        ScriviTestata = True
+                                        SaltaRicetta = True
                                         Exit For
                                     End If
                                 Next
 
 
-                                If ScriviTestata = False Then
+                                If SaltaRicetta = False Then
                                     MySaveArray.Add(Riga_read)
                                 End If
 
                             Case Else
 
-                                If ScriviTestata = False Then
+                                If SaltaRicetta = False Then
                                     MySaveArray.Add(Riga_read)
                                 End If
 
@@ -1061,14 +1061,14 @@ Module DriverFile_SD_Card
 
         Dim ControlloFileOK As Boolean = False
         Dim DriveSelect As String
-        Dim ScriviTestata As Boolean
+        Dim SaltaRicetta As Boolean
 
         Dim CampoFile() As String
         Dim i As Integer
 
         Dim CampoFile_Valore As String
 
-        ScriviTestata = False
+        SaltaRicetta = False
         Dim RicettaDaModificareOK As Boolean = False
 
 
@@ -1137,7 +1137,7 @@ Module DriverFile_SD_Card
                             Case CAMPO_HEADER_RICETTA
 
                                 Dim ID_Ricetta As Byte = 1
-                                ScriviTestata = False
+                                SaltaRicetta = False
                                 NomeRicetta = ""
                                 RicettaDaModificareOK = False
 
@@ -1158,11 +1158,11 @@ Module DriverFile_SD_Card
 
 
                                 If ID_Ricetta = 0 Then
-                                    ScriviTestata = True
+                                    SaltaRicetta = True
                                 End If
 
                                 If NomeRicetta = "" Then
-                                    ScriviTestata = True
+                                    SaltaRicetta = True
                                 End If
 
                                 ' Every recipe with this name is replaced by the current data,
@@ -1170,10 +1170,10 @@ Module DriverFile_SD_Card
                                 ' the edited recipe being added.
                                 If NomeRicetta = NomeRicettaDaModificare Then
                                     RicettaDaModificareOK = True
-                                    ScriviTestata = True
+                                    SaltaRicetta = True
                                 End If
 
-                                If ScriviTestata = False Then
+                                If SaltaRicetta = False Then
                                     MySaveArray.Add(Riga_read)
                                 End If
 
@@ -1191,7 +1191,7 @@ Module DriverFile_SD_Card
 
                             Case Else
 
-                                If ScriviTestata = False Then
+                                If SaltaRicetta = False Then
                                     MySaveArray.Add(Riga_read)
                                 End If
 

@@ -480,7 +480,7 @@ Public Class Form1
         Timer1.Enabled = True
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Memorizza.Click
+    Private Sub btn_Memorizza_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Memorizza.Click
 
         If DriverFile_SD_Card.SD_Card_CaricaNomiRicette Then 'Controllo dello stato della SD-Card, che nel server seriale
             ResetTabelleRicetta()
