@@ -193,7 +193,7 @@ Module DriverFile_SD_Card
             ChiudiFormAttesa()
 
             If ControlloFallito = True Then
-                Generic_Error_Message((Array_TabellaLingue(LinguaSelezionata, 85)))
+                Generic_Error_Message(Array_TabellaLingue(LinguaSelezionata, 85))
             End If
 
 
@@ -201,7 +201,7 @@ Module DriverFile_SD_Card
             ' fails at that value.
             If IndiceGenerale_Ricette >= 999 Then
                 ControlloFallito = True
-                Generic_Error_Message((Array_TabellaLingue(LinguaSelezionata, 86)))
+                Generic_Error_Message(Array_TabellaLingue(LinguaSelezionata, 86))
             End If
 
             If ControlloFallito = False Then
@@ -209,7 +209,7 @@ Module DriverFile_SD_Card
             End If
 
         Else
-            Generic_Error_Message((Array_TabellaLingue(LinguaSelezionata, 87)))
+            Generic_Error_Message(Array_TabellaLingue(LinguaSelezionata, 87))
         End If
 
 
@@ -589,7 +589,7 @@ Module DriverFile_SD_Card
                 ControlloFileOK = True
 
             Else
-                Generic_Error_Message((Array_TabellaLingue(LinguaSelezionata, 87)))
+                Generic_Error_Message(Array_TabellaLingue(LinguaSelezionata, 87))
             End If
 
 
@@ -835,11 +835,11 @@ Module DriverFile_SD_Card
 
                     TextIn.Close()
                 Else
-                    Generic_Error_Message((Array_TabellaLingue(LinguaSelezionata, 88)))
+                    Generic_Error_Message(Array_TabellaLingue(LinguaSelezionata, 88))
                 End If
 
             Else
-                Generic_Error_Message((Array_TabellaLingue(LinguaSelezionata, 87)))
+                Generic_Error_Message(Array_TabellaLingue(LinguaSelezionata, 87))
             End If
 
 
@@ -1031,7 +1031,7 @@ Module DriverFile_SD_Card
                 ControlloFileOK = True
 
             Else
-                Generic_Error_Message((Array_TabellaLingue(LinguaSelezionata, 87)))
+                Generic_Error_Message(Array_TabellaLingue(LinguaSelezionata, 87))
             End If
 
 
@@ -1130,7 +1130,6 @@ Module DriverFile_SD_Card
 
                                 ' Replacing a recipe keeps the count unchanged, although
                                 ' placeholders and nameless recipes are dropped below.
-                                IndiceGenerale_Ricette = IndiceGenerale_Ricette
                                 MySaveArray.Add(SD_card_Converti_CampoRicetta(CAMPO_HEADER_FILE, 0))
 
 
@@ -1233,7 +1232,7 @@ Module DriverFile_SD_Card
                 End If
 
             Else
-                Generic_Error_Message((Array_TabellaLingue(LinguaSelezionata, 87)))
+                Generic_Error_Message(Array_TabellaLingue(LinguaSelezionata, 87))
             End If
 
 
@@ -1295,11 +1294,9 @@ Module DriverFile_SD_Card
 
         Dim CampoValore As Date = "01/01/2010 00:00:00"
         Dim Secondi As Long
-        Dim Secondi_Ingresso As Long
         Dim Ore, Minuti As Byte
 
-        Secondi_Ingresso = Val(Mid(Valore, 3))
-        Secondi = Secondi_Ingresso
+        Secondi = Val(Mid(Valore, 3))
 
 
         If Mid(Valore, 3) = "NULL_" Then

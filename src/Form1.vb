@@ -39,11 +39,8 @@ Public Class Form1
         ' nested deeper keeps its old text. The type name must be exactly "GroupBox", so a
         ' subclass is treated as a plain control.
         For Each ctrl As Control In Me.Controls
-            Dim t As Type = ctrl.GetType
-            Dim s As String = t.Name
-
             Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form1))
-            If s = "GroupBox" Then
+            If ctrl.GetType.Name = "GroupBox" Then
                 resources.ApplyResources(ctrl, ctrl.Name, New Globalization.CultureInfo(MyCulture))
                 For Each subctrl As Control In ctrl.Controls
                     resources.ApplyResources(subctrl, subctrl.Name, New Globalization.CultureInfo(MyCulture))
@@ -503,8 +500,6 @@ Public Class Form1
         Dim i As Integer
         Dim ii As Integer
         Dim bOk As Boolean
-        Dim ex As Exception
-        Dim ex2 As Exception
 
         '----------------------------------------------------
         'Finestra delle caratteristiche generali della ricetta
@@ -629,7 +624,7 @@ Public Class Form1
                                     ' Reached only if both shift loops finished; an exception
                                     ' inside them skips this decrement.
                                     IndiceGenerale_StepRicetta -= 1
-                                Catch ex
+                                Catch
                                 End Try
 
                                 OperazioneModificaRicetta = EnumModificaRicetta.ATTESA
@@ -710,7 +705,7 @@ Public Class Form1
                                     Next
                                     Array_StepIngredienti(19) = Nothing
                                     IndiceGenerale_StepIngrediente -= 1
-                                Catch ex2
+                                Catch
                                 End Try
 
                                 OperazioneModificaRicetta = EnumModificaRicetta.ATTESA
