@@ -345,7 +345,7 @@ Public Class Form1
     Private Sub Inizio_Modifica_Ricetta()
         If (ListBox1.SelectedIndex >= 0) Then
             NomeRicettaDaModificare = ListBox1.SelectedItem.ToString
-            DriverFile_SD_Card.SD_card_LeggiRicetta_da_File("USER\USER.XML", NomeRicettaDaModificare)
+            DriverFile_SD_Card.SD_card_LeggiRicetta_da_File(PATH_SAVE_RICETTA, NomeRicettaDaModificare)
             TextBox1.Text = NomeRicettaDaModificare
             TextBox2.Text = DescrizioneNuovaRicetta
 
@@ -418,7 +418,7 @@ Public Class Form1
                 Case 6
 
                     ' The screen stays as it is if the save fails.
-                    If (DriverFile_SD_Card.SD_card_SalvaRicettaEsistente("USER\USER.XML")) Then
+                    If (DriverFile_SD_Card.SD_card_SalvaRicettaEsistente(PATH_SAVE_RICETTA)) Then
                         FinestraSelezionata(GroupBox_Principale)
 
                     End If
@@ -757,7 +757,7 @@ Public Class Form1
 
 
                         ' The panel changes only when the delete on the SD card reports success.
-                        If (SD_card_CancellaRicette_Esistenti("USER\USER.XML")) Then
+                        If (SD_card_CancellaRicette_Esistenti(PATH_SAVE_RICETTA)) Then
                             FinestraSelezionata(GroupBox_Principale)
                         End If
 
@@ -1006,7 +1006,7 @@ Public Class Form1
     Private Sub btn_EndMemorizza_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_EndMemorizza.Click
         Select Case StatoEsecuzioneProgramma
             Case EnumEsecuzioneProgramma.MEMORIZZAZIONE
-                If (DriverFile_SD_Card.SD_card_SalvaNuovaRicetta("USER\USER.XML")) Then
+                If (DriverFile_SD_Card.SD_card_SalvaNuovaRicetta(PATH_SAVE_RICETTA)) Then
                     FinestraSelezionata(GroupBox_Principale)
                 End If
 

@@ -8,8 +8,6 @@ Imports System.Reflection
 ''' </summary>
 Module Aiuti
 
-    Public Const FILE_RICETTE As String = "USER\USER.XML"
-
     ''' <summary>
     ''' Shows Form1 once per thread and waits for its first timer tick, which completes the start.
     ''' Each call begins at the main panel.
@@ -72,7 +70,7 @@ Module Aiuti
             Array_StepIngredienti(i).Ingrediente = "INGREDIENTE " & (i + 1)
             Array_StepIngredienti(i).StepRiferimento = i + 1
         Next
-        Assert.True(SD_card_SalvaNuovaRicetta(FILE_RICETTE))
+        Assert.True(SD_card_SalvaNuovaRicetta(PATH_SAVE_RICETTA))
     End Sub
 
     Function NomiSullaCard() As String()

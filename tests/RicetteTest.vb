@@ -50,7 +50,7 @@ Public Class RicetteTest
         Assert.True(F.GroupBox_Principale.Visible)
         Assert.Equal("<H><U>001", RigheFile(Card)(0))
 
-        SD_card_LeggiRicetta_da_File(FILE_RICETTE, "PASTA")
+        SD_card_LeggiRicetta_da_File(PATH_SAVE_RICETTA, "PASTA")
         Assert.Equal("AL POMODORO", DescrizioneNuovaRicetta)
         Assert.Equal((3, 2), (IndiceGenerale_StepRicetta, IndiceGenerale_StepIngrediente))
         With Array_StepRicetta(0)
@@ -127,7 +127,7 @@ Public Class RicetteTest
 
         Assert.Equal({"PRIMA", "SECONDA", "TERZA"}, NomiSullaCard())
         Assert.Equal(3, IndiceGenerale_Ricette)
-        SD_card_LeggiRicetta_da_File(FILE_RICETTE, "SECONDA")
+        SD_card_LeggiRicetta_da_File(PATH_SAVE_RICETTA, "SECONDA")
         Assert.Equal(("SECONDA", "CAMBIATA"), (NomeNuovaRicetta, DescrizioneNuovaRicetta))
         Assert.Equal((0, 90), (Array_StepRicetta(0).Velocita, Array_StepRicetta(0).Temperatura))
         Assert.Equal(1, IndiceGenerale_StepIngrediente)
@@ -198,7 +198,7 @@ Public Class RicetteTest
         ' What ENTER does once both questions are answered Yes.
         Array_NomiRicetteDaCancellare.Clear()
         Array_NomiRicetteDaCancellare.AddRange(F.CheckedListBox1.CheckedItems)
-        Assert.True(SD_card_CancellaRicette_Esistenti(FILE_RICETTE))
+        Assert.True(SD_card_CancellaRicette_Esistenti(PATH_SAVE_RICETTA))
 
         Assert.Equal({"SECONDA"}, NomiSullaCard())
         Assert.Equal(1, IndiceGenerale_Ricette)
