@@ -1,10 +1,9 @@
 Public Class Form1
     ''' <summary>
-    ''' Selezionato is matched against numbers and used as the first index of Array_TabellaLingue,
-    ''' so it must be a numeric string. Index 0 and unknown values select the invariant culture,
-    ''' which uses the neutral resources.
+    ''' Selezionato is the language (0-8) and the first index of Array_TabellaLingue. Index 0 and
+    ''' unknown values select the invariant culture, which uses the neutral resources.
     ''' </summary>
-    Sub ChangeLanguage(ByVal Selezionato As String)
+    Sub ChangeLanguage(ByVal Selezionato As Integer)
         Dim MyCulture As String = ""
 
         Select Case Selezionato
